@@ -92,9 +92,7 @@ Module modExample
 
     Private Function WindowName(ByVal objWindow As Object) As String
         If objWindow Is Nothing Then Return "all views"
-        For nIndex As Integer = 1 To mobjGeoApp.Windows.Count
-            If mobjGeoApp.Windows(nIndex) Is objWindow Then Return "window " & nIndex
-        Next
-        Return "a closed window"
+        Dim nIndex As Integer = mobjGeoApp.Windows.mobjItems.IndexOf(objWindow) + 1
+        Return If(nIndex = 0, "a closed window", "window " & nIndex)
     End Function
 End Module

@@ -180,7 +180,7 @@ Public Class PanService
         Catch
 
         Finally
-            If Not (objViewWindow Is Nothing) Then Runtime.InteropServices.Marshal.ReleaseComObject(objViewWindow)
+            ' The window itself is not released: MyMapWindows keeps it for RemoveView.
             If Not (theMapView Is Nothing) Then Runtime.InteropServices.Marshal.ReleaseComObject(theMapView)
         End Try
         '{END_BODY_AddView}

@@ -44,7 +44,7 @@ Namespace Intergraph.GeoMedia.GeoMedia
 
         ''' <summary>
         ''' Opens a window of the given type. Only a map window has a map view, shown in the main
-        ''' window.
+        ''' window. The window is handed out once, as GeoMedia hands a new window to AddView.
         ''' </summary>
         Public Function OpenWindow(ByVal sType As String) As MapWindow
             Dim objWindow As New MapWindow With {.Type = sType}
@@ -53,7 +53,7 @@ Namespace Intergraph.GeoMedia.GeoMedia
                 MainWindow.Controls.Add(objWindow.mobjMapView)
             End If
             mobjWindows.mobjItems.Add(objWindow)
-            Return objWindow
+            Return Marshal.AddRef(objWindow)
         End Function
 
         Public Sub CloseWindow(ByVal objWindow As MapWindow)
@@ -89,8 +89,12 @@ Namespace Intergraph.GeoMedia.GeoMedia
         Public Type As String
         Friend mobjMapView As MapviewLib.GMMapView
 
+        ''' <summary>
+        ''' Throws as a COM wrapper does once the plug-in has released the window down to zero.
+        ''' </summary>
         Public ReadOnly Property MapView() As MapviewLib.GMMapView
             Get
+                If Marshal.IsSeparated(Me) Then Throw New System.Runtime.InteropServices.InvalidComObjectException()
                 Return Marshal.AddRef(mobjMapView)
             End Get
         End Property

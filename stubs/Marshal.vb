@@ -24,6 +24,15 @@ Namespace Runtime.InteropServices
         End Function
 
         ''' <summary>
+        ''' Tells whether the object was released down to zero and not handed out since; a COM wrapper
+        ''' is then cut from its object and can no longer be used.
+        ''' </summary>
+        Friend Shared Function IsSeparated(ByVal objItem As Object) As Boolean
+            Dim nCount As Integer
+            Return mobjCounts.TryGetValue(objItem, nCount) AndAlso nCount = 0
+        End Function
+
+        ''' <summary>
         ''' Lowers the count of a stand-in GeoMedia object by one, down to zero, and returns what is
         ''' left. Any other object goes on to System's Marshal, which throws here as it finds no COM.
         ''' </summary>

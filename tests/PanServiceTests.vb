@@ -25,7 +25,7 @@ Public Class PanServiceTests
     ''' </summary>
     Private Function PostsPan(ByVal objWindow As MapWindow, Optional ByVal nKey As Short = 4, Optional ByVal nButton As Short = 1) As Boolean
         mobjGeoApp.MainWindow.Commands.Clear()
-        objWindow.MapView.Press(nButton, nKey)
+        objWindow.mobjMapView.Press(nButton, nKey)
         System.Windows.Forms.Application.DoEvents()
         Return mobjGeoApp.MainWindow.Commands.Contains(40057)
     End Function
@@ -100,11 +100,13 @@ Public Class PanServiceTests
         Dim objSecond As MapWindow = mobjGeoApp.OpenWindow("MapWindow")
         objService.Activate()
         Assert.True(PostsPan(objFirst) And PostsPan(objSecond))
+        Dim objOpened As MapWindow = mobjGeoApp.OpenWindow("MapWindow")
+        objService.AddView(objOpened)
 
         objService.Deactivate()
         Assert.Equal(New Object() {Nothing}, mobjListeners.Views(objService))
         Assert.True(objService.IsDone)
-        Assert.False(PostsPan(objFirst) Or PostsPan(objSecond))
+        Assert.False(PostsPan(objFirst) Or PostsPan(objSecond) Or PostsPan(objOpened))
     End Sub
 
     <Fact>
