@@ -78,9 +78,6 @@ Public Class PanService
         Dim objGeoAppWindows As Intergraph.GeoMedia.GeoMedia.Windows = Nothing 'MapWindow Collection
         Dim theMapView As Intergraph.GeoMedia.MapviewLib.GMMapView = Nothing
         Dim nWindowIndex As Integer
-        Dim nNumberOfWindows As Integer
-        Dim objGeoAppWindow As Object  ' Intergraph.GeoMedia.GeoMedia.Window
-        Dim EventServerObject As Object
 
         Try
             If bDoneWasTrue Then        ' Set all map window listeners now..
@@ -142,8 +139,6 @@ Public Class PanService
         '{BODY_Deactivate}
 
         Dim lngWindowIndex As Long
-        Dim theMapWindow As Intergraph.GeoMedia.GeoMedia.MapWindow = Nothing
-        Dim theMapView As Intergraph.GeoMedia.MapviewLib.GMMapView = Nothing
         Try
             ' Walks backwards because RemoveView takes each entry out of MyMapWindows; a forward
             ' walk would skip items.
