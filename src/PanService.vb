@@ -59,7 +59,7 @@ Public Class PanService
         mobjGeoViewListeners.Add(Nothing, Me)
         ' This call is late-bound on Object. The event server is passed to every AddMapView and
         ' released in Terminate.
-        MyEventServerObject = DirectCast(objApplication, Object).CreateService("GeoMedia.EventServer")
+        MyEventServerObject = objApplication.CreateService("GeoMedia.EventServer")
 
         ' Starting as done makes the first Activate take the full attach path.
         mbImDone = True        ' Done with input
@@ -81,7 +81,7 @@ Public Class PanService
 
         Try
             If bDoneWasTrue Then        ' Set all map window listeners now..
-                objGeoAppWindows = DirectCast(gobjGeoApp, Intergraph.GeoMedia.GeoMedia.DGMApplication).Windows  'GeoMedia  Application Object
+                objGeoAppWindows = gobjGeoApp.Windows  'GeoMedia  Application Object
                 ' Attach to all view windows.
                 With objGeoAppWindows
                     ' The host Windows collection is 1-based.

@@ -29,7 +29,7 @@ Public Class frmPanService
         ' Both codes must match as the event control reports them.
         If e.key = 4 And e.button = 1 Then
             ' Posts rather than sends, so the command runs after this handler returns.
-            PostMessage(CType(gobjGeoApp, Intergraph.GeoMedia.GeoMedia.DGMApplication).AppMainhWnd, WM_COMMAND, 40057, 0)
+            PostMessage(gobjGeoApp.AppMainhWnd, WM_COMMAND, 40057, 0)
             IsPanning = True
         End If
     End Sub

@@ -6,30 +6,19 @@ Option Explicit On
 Namespace Intergraph.GeoMedia.GeoMedia
 
     ''' <summary>
-    ''' The application's interface, through which the plug-in reads the windows and the handle that
-    ''' it posts commands to.
-    ''' </summary>
-    Public Interface DGMApplication
-        ReadOnly Property Windows() As Windows
-        ReadOnly Property AppMainhWnd() As Integer
-    End Interface
-
-    ''' <summary>
     ''' The host application. The example and the tests open and close its windows, as a user would.
     ''' </summary>
     Public Class Application
-        Implements DGMApplication
-
         Public ReadOnly MainWindow As New MainWindow
         Private ReadOnly mobjWindows As New Windows
 
-        Public ReadOnly Property Windows() As Windows Implements DGMApplication.Windows
+        Public ReadOnly Property Windows() As Windows
             Get
                 Return Marshal.AddRef(mobjWindows)
             End Get
         End Property
 
-        Public ReadOnly Property AppMainhWnd() As Integer Implements DGMApplication.AppMainhWnd
+        Public ReadOnly Property AppMainhWnd() As Integer
             Get
                 Return MainWindow.Handle.ToInt32()
             End Get
