@@ -155,7 +155,7 @@ Public Class PanService
         ' Forces released COM wrappers to be finalized before the host continues.
         GC.Collect()
         GC.WaitForPendingFinalizers()
-        '{BODY_Deactivate}
+        '{END_BODY_Deactivate}
     End Sub
 
 
